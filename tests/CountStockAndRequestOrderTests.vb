@@ -30,7 +30,7 @@ Public Class CountStockAndRequestOrderTests
         Dim docID As Integer = Web.CreateDocument(3, 1, 2)
         Web.Open(Site.PageUrl(3, 1, 2))
         Assert.Contains("<span id=""lbDocumentStatus"">Working</span>", Web.Html)
-        Assert.Equal(CStr(docID), Web.Tag("hdfStockCountDocId").Split(""""c)(7))
+        Assert.Contains("id=""hdfStockCountDocId"" name=""hdfStockCountDocId"" value=""" & docID & """", Web.Html)
     End Sub
 
     <Fact>

@@ -2,6 +2,7 @@
 Public Class Site
     Public Const Root As String = "http://127.0.0.1:8080/"
     Public Shared ReadOnly Src As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../src/"))
+    Private Shared ReadOnly ConnectionString As String = XDocument.Load(Src & "web.config").Root.<connectionStrings>.<add>.First().@connectionString
     Private ReadOnly Client As New HttpClient(New HttpClientHandler With {.CookieContainer = New CookieContainer, .AllowAutoRedirect = False})
     Public Url As String
     Public Html As String
@@ -90,8 +91,7 @@ Public Class Site
     End Function
 
     Public Shared Function Query(ByVal sql As String, ByVal ParamArray values() As Object) As Object
-        Dim config As XElement = XDocument.Load(Src & "web.config").Root.<connectionStrings>.<add>.First()
-        Using objCnn As New MySqlConnection(config.@connectionString)
+        Using objCnn As New MySqlConnection(ConnectionString)
             objCnn.Open()
             Dim cmd As New MySqlCommand(sql, objCnn)
             For i As Integer = 0 To values.Length - 1

@@ -114,11 +114,12 @@ Namespace POSInventoryPOROModule
                 resultText = "Document " & stockCountDocID & " not found."
                 Return False
             End If
+            Dim requestShopID As Integer = stockCountShopID
             If oldRequestDocId > 0 Then
                 requestDocID = oldRequestDocId
-                stockCountShopID = oldRequestShopId
+                requestShopID = oldRequestShopId
             End If
-            If LoadHeader(requestDocID, stockCountShopID, requestDoc) < 0 Then
+            If LoadHeader(requestDocID, requestShopID, requestDoc) < 0 Then
                 resultText = "Request order document " & requestDocID & " not found."
                 Return False
             End If
