@@ -19,6 +19,7 @@ Public Class CountStockAndRequestOrderTests
     <Fact>
     Public Sub OpenShowsTheTextsListsAndNewDocumentStateThenTheWorkingDocument()
         CancelWorkingDocuments(3)
+        Web.SignIn(3, "branch")
         Web.Open(Site.PageUrl(3, 1, 2))
         For Each text As String In {"Count Stock and Request Order", ">Create<", ">Search<", ">Status<", ">To inventory<", ">Due date<", ">Code<", ">Request<", "Approve this document?"}
             Assert.Contains(text, Web.Html)
@@ -38,9 +39,11 @@ Public Class CountStockAndRequestOrderTests
         Dim visitor As New Site
         visitor.Open(Site.PageUrl(1, 1, 1))
         Assert.StartsWith(Site.Root & "login.aspx", visitor.Url)
-        Web.Open(Site.PageUrl(1, 1, 1).Replace("StaffRoleID=1", "StaffRoleID=x"))
-        Assert.StartsWith(Site.Root & "login.aspx", Web.Url)
-        Web.SignIn(1, "manager")
+        For Each address As String In {Site.PageUrl(1, 1, 1).Replace("StaffRoleID=1", "StaffRoleID=x"), Site.PageUrl(2, 2, 1), Site.PageUrl(1, 2, 1)}
+            Web.Open(address)
+            Assert.StartsWith(Site.Root & "login.aspx", Web.Url)
+            Web.SignIn(1, "manager")
+        Next
         Web.Open(Site.PageUrl(1, 1, 1).Replace("LangID=1&", ""))
         Web.Open(Site.PageUrl(1, 1, 1))
         Assert.StartsWith(Site.Root & "login.aspx", Web.Url)
@@ -77,7 +80,7 @@ Public Class CountStockAndRequestOrderTests
     <Fact>
     Public Sub SavingCountsSetsRequestToMaxLessCountOrZeroPastMax()
         Dim docID As Integer = Web.CreateDocument()
-        Web.Post("btnSaveStockCount.x", "1", "btnSaveStockCount.y", "1", "txt_1_0", "20", "txt_1_1", "25", "txt_1_3", "500")
+        Web.Post("btnSaveStockCount.x", "1", "btnSaveStockCount.y", "1", "txt_1_0", "20", "txt_1_1", "25", "txt_1_2", "", "txt_1_3", "500")
         Assert.Equal("20,25,0,500", Amounts(docID))
         Assert.Equal("30,0,48,0", Amounts(Web.Arg("oldRequestDocId")))
         Assert.Contains("id=""txt_2_0"" value=""30.00""", Web.Html)
@@ -86,8 +89,8 @@ Public Class CountStockAndRequestOrderTests
     <Fact>
     Public Sub SavingRequestsStoresTheTypedAmounts()
         Dim docID As Integer = Web.CreateDocument()
-        Web.Post("btnSaveRequestOrder.x", "1", "btnSaveRequestOrder.y", "1", "txt_2_2", "7", "txt_2_3", "12.5")
-        Assert.Equal("0,0,7,13", Amounts(Web.Arg("oldRequestDocId")))
+        Web.Post("btnSaveRequestOrder.x", "1", "btnSaveRequestOrder.y", "1", "txt_2_1", "7", "txt_2_2", "", "txt_2_3", "12.5")
+        Assert.Equal("0,7,0,13", Amounts(Web.Arg("oldRequestDocId")))
         Assert.Equal("0,0,0,0", Amounts(docID))
         Assert.Contains("id=""txt_2_3"" value=""12.50""", Web.Html)
     End Sub

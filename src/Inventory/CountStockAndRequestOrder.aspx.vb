@@ -51,13 +51,14 @@ Partial Public Class Inventory_CountStockAndRequestOrder
             Else
                 Response.Redirect("../logout.aspx")
             End If
-            If Not (Request.QueryString("StaffID") Is Nothing) And IsNumeric(Request.QueryString("StaffID")) = True Then
+            If Not (Request.QueryString("StaffID") Is Nothing) And IsNumeric(Request.QueryString("StaffID")) = True AndAlso CInt(Request.QueryString("StaffID")) = CInt(User.Identity.Name) Then
                 staffID = CInt(Request.QueryString("StaffID"))
             Else
                 Response.Redirect("../logout.aspx")
             End If
 
-            If Not (Request.QueryString("StaffRoleID") Is Nothing) And IsNumeric(Request.QueryString("StaffRoleID")) = True Then
+            Dim sfData As New Staff_Data
+            If Not (Request.QueryString("StaffRoleID") Is Nothing) And IsNumeric(Request.QueryString("StaffRoleID")) = True AndAlso Staffs.StaffInfo(objDB, objCnn, staffID, sfData, "") AndAlso sfData.StaffRoleID = CInt(Request.QueryString("StaffRoleID")) Then
                 staffRoleID = CInt(Request.QueryString("StaffRoleID"))
 
             Else
@@ -336,7 +337,7 @@ Partial Public Class Inventory_CountStockAndRequestOrder
                     xDetail.Append("</tr>")
                 Next
             Catch ex As Exception
-
+                msgResponse.Text = ex.Message
             End Try
         End If
 
@@ -934,8 +935,9 @@ Partial Public Class Inventory_CountStockAndRequestOrder
 
                 countNum = CInt(Request.Form("hdfTotalRecord"))
                 If countNum > 0 Then
-                    For num = 0 To countNum
+                    For num = 0 To countNum - 1
                         mID = CInt(Request.Form("hdf_m2_" & num))
+                        amt2 = 0
                         If IsNumeric(Request.Form("txt_2_" & num)) Then
                             amt2 = CDec(Request.Form("txt_2_" & num))
                         End If
@@ -982,8 +984,9 @@ Partial Public Class Inventory_CountStockAndRequestOrder
                 countNum = CInt(Request.Form("hdfTotalRecord"))
 
                 If countNum > 0 Then
-                    For num = 0 To countNum
+                    For num = 0 To countNum - 1
                         mID = CInt(Request.Form("hdf_m1_" & num))
+                        amt1 = 0
                         If IsNumeric(Request.Form("txt_1_" & num)) Then
                             amt1 = CDec(Request.Form("txt_1_" & num))
                         End If
@@ -1061,7 +1064,7 @@ Partial Public Class Inventory_CountStockAndRequestOrder
                             sb.Append("<th nowrap=""nowrap"" style=""width:15%;"">Code</th>")
                             sb.Append(" <th nowrap=""nowrap"">Name</th>")
                             sb.Append("</tr>")
-                            sb.Append("<thead>")
+                            sb.Append("</thead>")
                             sb.Append("<tbody>")
                             If xList.Count > 0 Then
                                 For j As Integer = 0 To xList.Count - 1
@@ -1099,7 +1102,7 @@ Partial Public Class Inventory_CountStockAndRequestOrder
                 End If
             End If
         Catch ex As Exception
-
+            msgResponse.Text = ex.Message
         End Try
     End Sub
 
@@ -1112,19 +1115,19 @@ Partial Public Class Inventory_CountStockAndRequestOrder
         tFile = Request.PhysicalApplicationPath
         tFile = tFile & "\TextFiles\"
         tFile = tFile & fName
-        Dim sv As StreamReader = File.OpenText(tFile)
-        While sv.EndOfStream = False
-            Dim line As String = sv.ReadLine()
+        Using sv As StreamReader = File.OpenText(tFile)
+            While sv.EndOfStream = False
+                Dim line As String = sv.ReadLine()
 
-            If Trim(line) <> "" Then
-                Dim x As New ImportDocDetailFromTextFile_Data
-                x.MaterialCode = Split(line, ",")(0)
-                x.Amount = CDec(Split(line, ",")(1))
+                If Trim(line) <> "" Then
+                    Dim x As New ImportDocDetailFromTextFile_Data
+                    x.MaterialCode = Split(line, ",")(0)
+                    x.Amount = CDec(Split(line, ",")(1))
 
-                xList.Add(x)
-            End If
-        End While
-        sv.Close()
+                    xList.Add(x)
+                End If
+            End While
+        End Using
         Return xList
     End Function
 
@@ -1184,7 +1187,7 @@ Partial Public Class Inventory_CountStockAndRequestOrder
                             sb.Append("<th nowrap=""nowrap"" style=""width:15%;"">Code</th>")
                             sb.Append(" <th nowrap=""nowrap"">Name</th>")
                             sb.Append("</tr>")
-                            sb.Append("<thead>")
+                            sb.Append("</thead>")
                             sb.Append("<tbody>")
 
                             If xList.Count > 0 Then
@@ -1227,7 +1230,7 @@ Partial Public Class Inventory_CountStockAndRequestOrder
                 End If
             End If
         Catch ex As Exception
-
+            msgResponse.Text = ex.Message
         End Try
     End Sub
     Public Enum FocusControl
