@@ -122,38 +122,38 @@ Partial Public Class Inventory_CountStockAndRequestOrder
                             If Request.QueryString("DocumentID") > 0 Then
                                 If LoadNewDocument(CInt(Request.QueryString("DocumentID")), CInt(Request.QueryString("DocumentShopID")), 0, 0, CInt(Request.QueryString("oldRequestDocId")), CInt(Request.QueryString("oldRequestShopId")), errStr) = True Then
                                     Call DisableButton(docData)
-                                    Call ShowReport(docData, FocusControl.Initail)
+                                    Call ShowReport(docData, FocusControl.Initial)
                                 Else
                                     Call CheckDocument(staffID, errStr, foundDoc, docData)
                                     Call DisableButton(docData)
-                                    Call ShowReport(docData, FocusControl.Initail)
+                                    Call ShowReport(docData, FocusControl.Initial)
                                 End If
                             Else
                                 Call CheckDocument(staffID, errStr, foundDoc, docData)
                                 Call DisableButton(docData)
-                                Call ShowReport(docData, FocusControl.Initail)
+                                Call ShowReport(docData, FocusControl.Initial)
                             End If
                         ElseIf Request.QueryString("Action") = 2 Then
 
                             If LoadNewDocument(CInt(Request.QueryString("DocumentID")), CInt(Request.QueryString("DocumentShopID")), 0, 0, CInt(Request.QueryString("oldRequestDocId")), CInt(Request.QueryString("oldRequestShopId")), errStr) = True Then
                                 Call DisableButton(docData)
-                                Call ShowReport(docData, FocusControl.Initail)
+                                Call ShowReport(docData, FocusControl.Initial)
                             Else
                                 msgResponse.Text = errStr
                                 Call CheckDocument(staffID, errStr, foundDoc, docData)
                                 Call DisableButton(docData)
-                                Call ShowReport(docData, FocusControl.Initail)
+                                Call ShowReport(docData, FocusControl.Initial)
                             End If
                         ElseIf Request.QueryString("Action") = 3 Then
                             If Not Request.QueryString("ModeEdit") Is Nothing Then
                                 If LoadNewDocument(CInt(Request.QueryString("DocumentID")), CInt(Request.QueryString("DocumentShopID")), 0, 0, CInt(Request.QueryString("oldRequestDocId")), CInt(Request.QueryString("oldRequestShopId")), errStr) = True Then
                                     Call DisableButton(docData)
-                                    Call ShowReport(docData, FocusControl.Initail)
+                                    Call ShowReport(docData, FocusControl.Initial)
                                 Else
                                     msgResponse.Text = errStr
                                     Call CheckDocument(staffID, errStr, foundDoc, docData)
                                     Call DisableButton(docData)
-                                    Call ShowReport(docData, FocusControl.Initail)
+                                    Call ShowReport(docData, FocusControl.Initial)
                                 End If
 
                             End If
@@ -161,14 +161,14 @@ Partial Public Class Inventory_CountStockAndRequestOrder
                         ElseIf Request.QueryString("Action") = 4 Then
                             If LoadNewDocument(CInt(Request.QueryString("DocumentID")), CInt(Request.QueryString("DocumentShopID")), 0, 0, CInt(Request.QueryString("oldRequestDocId")), CInt(Request.QueryString("oldRequestShopId")), errStr) = True Then
                                 Call DisableButton(docData)
-                                Call ShowReport(docData, FocusControl.Initail)
+                                Call ShowReport(docData, FocusControl.Initial)
                                 xHeader.Style.Add("display", "none")
                                 xButton.Style.Add("display", "none")
                             Else
                                 msgResponse.Text = errStr
                                 Call CheckDocument(staffID, errStr, foundDoc, docData)
                                 Call DisableButton(docData)
-                                Call ShowReport(docData, FocusControl.Initail)
+                                Call ShowReport(docData, FocusControl.Initial)
                             End If
                         End If
                     End If
@@ -176,12 +176,12 @@ Partial Public Class Inventory_CountStockAndRequestOrder
                     Dim foundDoc As Boolean = False
                     If LoadNewDocument(docData.StockCountDocumentData.DocumentID, docData.StockCountDocumentData.DocumentShopID, 0, 0, 0, 0, errStr) = True Then
                         Call DisableButton(docData)
-                        Call ShowReport(docData, FocusControl.Initail)
+                        Call ShowReport(docData, FocusControl.Initial)
                     Else
                         msgResponse.Text = ""
                         Call CheckDocument(staffID, errStr, foundDoc, docData)
                         Call DisableButton(docData)
-                        Call ShowReport(docData, FocusControl.Initail)
+                        Call ShowReport(docData, FocusControl.Initial)
                     End If
                 End If
 
@@ -654,8 +654,8 @@ Partial Public Class Inventory_CountStockAndRequestOrder
         End If
 
     End Function
-    Function SaveDocument(ByVal inventoryID As Integer, ByVal toventoryID As Integer, ByVal DocumentDate As Date, ByVal note As String, ByVal invoiceNo As String, ByVal DueDate As Date, ByRef resultText As String) As Boolean
-        If objInv.StockCountAndRequest_SaveDataIntoDB(docData, inventoryID, toventoryID, DocumentDate, note, DueDate, invoiceNo, resultText) = True Then
+    Function SaveDocument(ByVal inventoryID As Integer, ByVal toInventoryID As Integer, ByVal DocumentDate As Date, ByVal note As String, ByVal invoiceNo As String, ByVal DueDate As Date, ByRef resultText As String) As Boolean
+        If objInv.StockCountAndRequest_SaveDataIntoDB(docData, inventoryID, toInventoryID, DocumentDate, note, DueDate, invoiceNo, resultText) = True Then
             hdfDocumentID.Value = docData.RequestDocumentData.DocumentID
             hdfDocumentShopID.Value = docData.RequestDocumentData.DocumentShopID
             hdfStockCountDocId.Value = docData.StockCountDocumentData.DocumentID
@@ -670,7 +670,7 @@ Partial Public Class Inventory_CountStockAndRequestOrder
         End If
     End Function
 
-    Function CancelDocment(ByRef docData As StockCountAndRequestDocument_Data, ByRef resultText As String) As Boolean
+    Function CancelDocument(ByRef docData As StockCountAndRequestDocument_Data, ByRef resultText As String) As Boolean
 
         If objInv.StockCountAndRequest_CancelDocument(staffID, docData, resultText) = True Then
             hdfDocumentID.Value = docData.RequestDocumentData.DocumentID
@@ -711,9 +711,9 @@ Partial Public Class Inventory_CountStockAndRequestOrder
         End If
     End Function
 
-    Function LoadNewDocument(ByVal stockCountDocID As Integer, ByVal stockCountShopId As Integer, ByVal oldStockCountDocId As Integer, ByVal oldStockCountShopId As Integer, ByVal oldRequestDocId As Integer, ByVal oldReqestShopID As Integer, ByRef resultText As String) As Boolean
+    Function LoadNewDocument(ByVal stockCountDocID As Integer, ByVal stockCountShopId As Integer, ByVal oldStockCountDocId As Integer, ByVal oldStockCountShopId As Integer, ByVal oldRequestDocId As Integer, ByVal oldRequestShopID As Integer, ByRef resultText As String) As Boolean
 
-        If objInv.StockCountAndRequest_LoadDocument(StockRequestID, stockCountDocID, stockCountShopId, oldStockCountDocId, oldStockCountShopId, oldRequestDocId, oldReqestShopID, docData, resultText) = True Then
+        If objInv.StockCountAndRequest_LoadDocument(StockRequestID, stockCountDocID, stockCountShopId, oldStockCountDocId, oldStockCountShopId, oldRequestDocId, oldRequestShopID, docData, resultText) = True Then
             hdfDocumentID.Value = docData.RequestDocumentData.DocumentID
             hdfDocumentShopID.Value = docData.RequestDocumentData.DocumentShopID
             hdfStockCountDocId.Value = docData.StockCountDocumentData.DocumentID
@@ -740,7 +740,7 @@ Partial Public Class Inventory_CountStockAndRequestOrder
             Dim foundDoc As Boolean = False
             Call CheckDocument(staffID, errorText, foundDoc, docData)
             Call DisableButton(docData)
-            Call ShowReport(docData, FocusControl.Initail)
+            Call ShowReport(docData, FocusControl.Initial)
         End If
     End Sub
 
@@ -784,7 +784,7 @@ Partial Public Class Inventory_CountStockAndRequestOrder
                     Dim foundDoc As Boolean = False
                     Call CheckDocument(staffID, resultText, foundDoc, docData)
                     Call DisableButton(docData)
-                    Call ShowReport(docData, FocusControl.Initail)
+                    Call ShowReport(docData, FocusControl.Initial)
                 Else
                     Response.Redirect("CountStockAndRequestOrder.aspx?Action=2&DocumentID=" & hdfStockCountDocId.Value & "&DocumentShopID=" & hdfStockCountShopId.Value & "&oldRequestDocId=" & hdfDocumentID.Value & "&oldRequestShopId=" & hdfDocumentShopID.Value & pms_url)
                 End If
@@ -820,12 +820,12 @@ Partial Public Class Inventory_CountStockAndRequestOrder
             End If
 
             If LoadNewDocument(stockCountDocId, stockCountShopId, 0, 0, docID, shopID, resultText) = True Then
-                If CancelDocment(docData, resultText) = False Then
+                If CancelDocument(docData, resultText) = False Then
                     msgResponse.Text = resultText
                     Dim foundDoc As Boolean = False
                     Call CheckDocument(staffID, resultText, foundDoc, docData)
                     Call DisableButton(docData)
-                    Call ShowReport(docData, FocusControl.Initail)
+                    Call ShowReport(docData, FocusControl.Initial)
                 Else
                     Response.Redirect("../default.aspx?a=1&LangID=" & langID & "&StaffID=" & staffID & "&StaffRoleID=" & staffRoleID & "&InvenID=" & Request.QueryString("InvenID"))
                 End If
@@ -874,7 +874,7 @@ Partial Public Class Inventory_CountStockAndRequestOrder
                     Dim foundDoc As Boolean = False
                     Call CheckDocument(staffID, resultText, foundDoc, docData)
                     Call DisableButton(docData)
-                    Call ShowReport(docData, FocusControl.Initail)
+                    Call ShowReport(docData, FocusControl.Initial)
                 Else
                     Response.Redirect("CountStockAndRequestOrder.aspx?Action=2&DocumentID=" & hdfStockCountDocId.Value & "&DocumentShopID=" & hdfStockCountShopId.Value & "&oldRequestDocId=" & hdfDocumentID.Value & "&oldRequestShopId=" & hdfDocumentShopID.Value & pms_url)
                 End If
@@ -1234,7 +1234,7 @@ Partial Public Class Inventory_CountStockAndRequestOrder
         End Try
     End Sub
     Public Enum FocusControl
-        Initail = -1
+        Initial = -1
         Code = 0
         Amount = 1
         Price = 2
