@@ -908,7 +908,7 @@ Partial Public Class Inventory_CountStockAndRequestOrder
 
     Protected Sub btnSaveRequestOrder_Click(sender As Object, e As ImageClickEventArgs) Handles btnSaveRequestOrder.Click
         Dim num As Integer = 0
-        Dim amt2 As Decimal
+        Dim requestAmount As Decimal
         If checkConHQ = True Then
             Dim countNum As Integer = 0
             Dim resultText As String = ""
@@ -937,14 +937,14 @@ Partial Public Class Inventory_CountStockAndRequestOrder
                 If countNum > 0 Then
                     For num = 0 To countNum - 1
                         mID = CInt(Request.Form("hdf_m2_" & num))
-                        amt2 = 0
+                        requestAmount = 0
                         If IsNumeric(Request.Form("txt_2_" & num)) Then
-                            amt2 = CDec(Request.Form("txt_2_" & num))
+                            requestAmount = CDec(Request.Form("txt_2_" & num))
                         End If
 
                         uID = CInt(Request.Form("hdf_u2_" & num))
 
-                        Call objInv.StockCountAndRequest_UpdateDocDetailForRequest(docData, num, mID, amt2, uID, resultText)
+                        Call objInv.StockCountAndRequest_UpdateDocDetailForRequest(docData, num, mID, requestAmount, uID, resultText)
                     Next
                 End If
                 Response.Redirect("CountStockAndRequestOrder.aspx?Action=2&DocumentID=" & hdfStockCountDocId.Value & "&DocumentShopID=" & hdfStockCountShopId.Value & "&oldRequestDocId=" & hdfDocumentID.Value & "&oldRequestShopId=" & hdfDocumentShopID.Value & pms_url)
@@ -955,7 +955,7 @@ Partial Public Class Inventory_CountStockAndRequestOrder
 
     Protected Sub btnSaveStockCount_Click(sender As Object, e As ImageClickEventArgs) Handles btnSaveStockCount.Click
         Dim num As Integer = 0
-        Dim amt1 As Decimal
+        Dim countAmount As Decimal
         If checkConHQ = True Then
             Dim countNum As Integer = 0
             Dim resultText As String = ""
@@ -963,9 +963,9 @@ Partial Public Class Inventory_CountStockAndRequestOrder
             Dim shopID As Integer = 0
             Dim stockCountDocId As Integer = 0
             Dim stockCountShopId As Integer = 0
-            Dim amt2 As Decimal
-            Dim amt3 As Decimal
-            Dim amt4 As Decimal
+            Dim requestAmount As Decimal
+            Dim minAmount As Decimal
+            Dim maxAmount As Decimal
             Dim mID As Integer
             Dim uID As Integer
             If Not (Request.QueryString("DocumentID") Is Nothing) Then
@@ -986,21 +986,21 @@ Partial Public Class Inventory_CountStockAndRequestOrder
                 If countNum > 0 Then
                     For num = 0 To countNum - 1
                         mID = CInt(Request.Form("hdf_m1_" & num))
-                        amt1 = 0
+                        countAmount = 0
                         If IsNumeric(Request.Form("txt_1_" & num)) Then
-                            amt1 = CDec(Request.Form("txt_1_" & num))
+                            countAmount = CDec(Request.Form("txt_1_" & num))
                         End If
 
                         uID = CInt(Request.Form("hdf_u1_" & num))
-                        amt3 = CDec(Request.Form("hdf_mtn1_" & num))
-                        amt4 = CDec(Request.Form("hdf_mtm1_" & num))
+                        minAmount = CDec(Request.Form("hdf_mtn1_" & num))
+                        maxAmount = CDec(Request.Form("hdf_mtm1_" & num))
 
-                        amt2 = amt4 - amt1
-                        If amt1 > amt4 Then
-                            amt2 = 0
+                        requestAmount = maxAmount - countAmount
+                        If countAmount > maxAmount Then
+                            requestAmount = 0
                         End If
-                        Call objInv.StockCountAndRequest_UpdateDocDetailForStockCount(docData, num, mID, amt1, uID, resultText)
-                        Call objInv.StockCountAndRequest_UpdateDocDetailForRequest(docData, num, mID, amt2, uID, resultText)
+                        Call objInv.StockCountAndRequest_UpdateDocDetailForStockCount(docData, num, mID, countAmount, uID, resultText)
+                        Call objInv.StockCountAndRequest_UpdateDocDetailForRequest(docData, num, mID, requestAmount, uID, resultText)
                     Next
                 End If
                 Response.Redirect("CountStockAndRequestOrder.aspx?Action=2&DocumentID=" & hdfStockCountDocId.Value & "&DocumentShopID=" & hdfStockCountShopId.Value & "&oldRequestDocId=" & hdfDocumentID.Value & "&oldRequestShopId=" & hdfDocumentShopID.Value & pms_url)
@@ -1012,7 +1012,7 @@ Partial Public Class Inventory_CountStockAndRequestOrder
     Protected Sub btnLoadStockCount_ServerClick(sender As Object, e As EventArgs) Handles btnLoadStockCount.ServerClick
         Try
             Dim textFile As String
-            Dim citext As String
+            Dim extension As String
             Dim objDT As New DataTable
             Dim tFile As String
             Dim item As Integer()
@@ -1028,8 +1028,8 @@ Partial Public Class Inventory_CountStockAndRequestOrder
             tFile = Request.PhysicalApplicationPath
             tFile = tFile & "\TextFiles\"
             If flStockCount.HasFile Then
-                citext = Path.GetExtension(textFile)
-                If citext = ".csv" Or citext = ".txt" Then
+                extension = Path.GetExtension(textFile)
+                If extension = ".csv" Or extension = ".txt" Then
                     tFile = tFile & textFile
                     flStockCount.SaveAs(tFile)
                     xList = ReadCSVAndText(textFile)
@@ -1115,9 +1115,9 @@ Partial Public Class Inventory_CountStockAndRequestOrder
         tFile = Request.PhysicalApplicationPath
         tFile = tFile & "\TextFiles\"
         tFile = tFile & fName
-        Using sv As StreamReader = File.OpenText(tFile)
-            While sv.EndOfStream = False
-                Dim line As String = sv.ReadLine()
+        Using reader As StreamReader = File.OpenText(tFile)
+            While reader.EndOfStream = False
+                Dim line As String = reader.ReadLine()
 
                 If Trim(line) <> "" Then
                     Dim x As New ImportDocDetailFromTextFile_Data
@@ -1134,7 +1134,7 @@ Partial Public Class Inventory_CountStockAndRequestOrder
     Protected Sub btnLoadRequestOrder_ServerClick(sender As Object, e As EventArgs) Handles btnLoadRequestOrder.ServerClick
         Try
             Dim textFile As String
-            Dim citext As String
+            Dim extension As String
             Dim objDT As New DataTable
             Dim tFile As String
             Dim item As Integer()
@@ -1150,8 +1150,8 @@ Partial Public Class Inventory_CountStockAndRequestOrder
             tFile = Request.PhysicalApplicationPath
             tFile = tFile & "\TextFiles\"
             If flRequestOrder.HasFile Then
-                citext = Path.GetExtension(textFile)
-                If citext = ".csv" Or citext = ".txt" Then
+                extension = Path.GetExtension(textFile)
+                If extension = ".csv" Or extension = ".txt" Then
                     tFile = tFile & textFile
                     flRequestOrder.SaveAs(tFile)
                     xList = ReadCSVAndText(textFile)
