@@ -84,7 +84,7 @@ Partial Public Class Inventory_CountStockAndRequestOrder
                 btnCreateDocumentfromTemplate.Style.Add("display", "none")
             End If
             pms_url = pms_url & "&headHQOrBranch=" & headHQOrBranch
-            Dim StockCountRequestTypeIDData As New List(Of DocumentStockCountRequestSetting_Data)
+            Dim StockCountRequestTypeIDData As List(Of DocumentStockCountRequestSetting_Data)
             StockCountRequestTypeIDData = Documents.GetDocumentStockCountRequestSetting(objDB, objCnn)
             DocumentTypeID = StockCountRequestTypeIDData(0).StockDocumentTypeID
             DocumentRequestTypeID = StockCountRequestTypeIDData(0).RequestDocumentTypeID
@@ -307,7 +307,6 @@ Partial Public Class Inventory_CountStockAndRequestOrder
 
 
         Dim xDetail As New System.Text.StringBuilder()
-        Dim xHeader As New System.Text.StringBuilder()
         Dim xFooter As New System.Text.StringBuilder()
         Dim cIndex As Integer = 0
         If objDocData.StockCountDocumentData.DocDetailList.Count > 0 Then
@@ -371,7 +370,7 @@ Partial Public Class Inventory_CountStockAndRequestOrder
 
     Sub ShowYear(ByVal selYear As Integer)
         RdoDocs_DdlYear.Items.Clear()
-        Dim iYear As New List(Of DropDownListDate_Data)
+        Dim iYear As List(Of DropDownListDate_Data)
         iYear = Shops.DropDownListDate.Year(langID, 3)
         If iYear.Count > 0 Then
             Dim item As ListItem
@@ -379,7 +378,7 @@ Partial Public Class Inventory_CountStockAndRequestOrder
                 For c As Integer = 0 To iYear.Count - 1
                     item = New ListItem
                     item.Text = iYear(c).Text
-                    item.Value() = iYear(c).Value
+                    item.Value = iYear(c).Value
                     RdoDocs_DdlYear.Items.Add(item)
                 Next
             Else
@@ -387,7 +386,7 @@ Partial Public Class Inventory_CountStockAndRequestOrder
                     If selYear = iYear(c).Value Then
                         item = New ListItem
                         item.Text = iYear(c).Text
-                        item.Value() = iYear(c).Value
+                        item.Value = iYear(c).Value
                         RdoDocs_DdlYear.Items.Add(item)
                         Exit For
                     End If
@@ -397,21 +396,21 @@ Partial Public Class Inventory_CountStockAndRequestOrder
     End Sub
     Sub ShowDueYear()
         RdoDues_DdlYear.Items.Clear()
-        Dim iYear As New List(Of DropDownListDate_Data)
+        Dim iYear As List(Of DropDownListDate_Data)
         iYear = Shops.DropDownListDate.Year(langID, 3)
         If iYear.Count > 0 Then
             Dim item As ListItem
             For c As Integer = 0 To iYear.Count - 1
                 item = New ListItem
                 item.Text = iYear(c).Text
-                item.Value() = iYear(c).Value
+                item.Value = iYear(c).Value
                 RdoDues_DdlYear.Items.Add(item)
             Next
         End If
     End Sub
     Sub ShowMonth(ByVal selMonth As Integer)
         RdoDocs_DdlMonth.Items.Clear()
-        Dim iMonth As New List(Of DropDownListDate_Data)
+        Dim iMonth As List(Of DropDownListDate_Data)
         iMonth = Shops.DropDownListDate.Month(langID)
         If iMonth.Count > 0 Then
             Dim item As ListItem
@@ -419,7 +418,7 @@ Partial Public Class Inventory_CountStockAndRequestOrder
                 For c As Integer = 0 To iMonth.Count - 1
                     item = New ListItem
                     item.Text = iMonth(c).Text
-                    item.Value() = iMonth(c).Value
+                    item.Value = iMonth(c).Value
                     RdoDocs_DdlMonth.Items.Add(item)
                 Next
             Else
@@ -427,7 +426,7 @@ Partial Public Class Inventory_CountStockAndRequestOrder
                     If selMonth = iMonth(c).Value Then
                         item = New ListItem
                         item.Text = iMonth(c).Text
-                        item.Value() = iMonth(c).Value
+                        item.Value = iMonth(c).Value
                         RdoDocs_DdlMonth.Items.Add(item)
                         Exit For
                     End If
@@ -437,14 +436,14 @@ Partial Public Class Inventory_CountStockAndRequestOrder
     End Sub
     Sub ShowDueMonth()
         RdoDues_DdlMonth.Items.Clear()
-        Dim iMonth As New List(Of DropDownListDate_Data)
+        Dim iMonth As List(Of DropDownListDate_Data)
         iMonth = Shops.DropDownListDate.Month(langID)
         If iMonth.Count > 0 Then
             Dim item As ListItem
             For c As Integer = 0 To iMonth.Count - 1
                 item = New ListItem
                 item.Text = iMonth(c).Text
-                item.Value() = iMonth(c).Value
+                item.Value = iMonth(c).Value
                 RdoDues_DdlMonth.Items.Add(item)
             Next
 
@@ -452,7 +451,7 @@ Partial Public Class Inventory_CountStockAndRequestOrder
     End Sub
     Sub ShowDay(ByVal selDay As Integer)
         RdoDocs_DdlDay.Items.Clear()
-        Dim iDay As New List(Of DropDownListDate_Data)
+        Dim iDay As List(Of DropDownListDate_Data)
         iDay = Shops.DropDownListDate.Day(langID)
         If iDay.Count > 0 Then
             Dim item As ListItem
@@ -460,7 +459,7 @@ Partial Public Class Inventory_CountStockAndRequestOrder
                 For c As Integer = 0 To iDay.Count - 1
                     item = New ListItem
                     item.Text = iDay(c).Text
-                    item.Value() = iDay(c).Value
+                    item.Value = iDay(c).Value
                     RdoDocs_DdlDay.Items.Add(item)
                 Next
             Else
@@ -468,7 +467,7 @@ Partial Public Class Inventory_CountStockAndRequestOrder
                     If selDay = iDay(c).Value Then
                         item = New ListItem
                         item.Text = iDay(c).Text
-                        item.Value() = iDay(c).Value
+                        item.Value = iDay(c).Value
                         RdoDocs_DdlDay.Items.Add(item)
                         Exit For
                     End If
@@ -478,21 +477,21 @@ Partial Public Class Inventory_CountStockAndRequestOrder
     End Sub
     Sub ShowDueDay()
         RdoDues_DdlDay.Items.Clear()
-        Dim iDay As New List(Of DropDownListDate_Data)
+        Dim iDay As List(Of DropDownListDate_Data)
         iDay = Shops.DropDownListDate.Day(langID)
         If iDay.Count > 0 Then
             Dim item As ListItem
             For c As Integer = 0 To iDay.Count - 1
                 item = New ListItem
                 item.Text = iDay(c).Text
-                item.Value() = iDay(c).Value
+                item.Value = iDay(c).Value
                 RdoDues_DdlDay.Items.Add(item)
             Next
 
         End If
     End Sub
     Sub ShopInfo(ByVal selShop As Integer)
-        Dim xInv As New List(Of Shop_Data)
+        Dim xInv As List(Of Shop_Data)
         xInv = Shops.GetInventoryView(objDB, objCnn, InvId, staffRoleID)
         ddlInv.Items.Clear()
         If ddlInv.Items.Count = 0 Then
@@ -504,7 +503,7 @@ Partial Public Class Inventory_CountStockAndRequestOrder
     End Sub
 
     Sub ToShopInfo(ByVal selShop As Integer, ByVal fromInvID As Integer)
-        Dim xInv As New List(Of Shop_Data)
+        Dim xInv As List(Of Shop_Data)
         xInv = Shops.GetToInventoryView(objDB, objCnn, fromInvID, staffRoleID)
         ddlToInv.Items.Clear()
         If ddlToInv.Items.Count = 0 Then
@@ -1013,7 +1012,6 @@ Partial Public Class Inventory_CountStockAndRequestOrder
         Try
             Dim textFile As String
             Dim extension As String
-            Dim objDT As New DataTable
             Dim tFile As String
             Dim item As Integer()
             Dim docID As Integer = 0
@@ -1077,7 +1075,7 @@ Partial Public Class Inventory_CountStockAndRequestOrder
                                             notFoundCount = 0
                                         End If
                                         sb.Append("<td style=""text-align:center;"">" & (j + 1) & ".</td>")
-                                        sb.Append(" <td style=""text-align:left;"">" & xList(j).MaterialCode.ToString & "</td>")
+                                        sb.Append(" <td style=""text-align:left;"">" & xList(j).MaterialCode & "</td>")
                                         sb.Append(" <td style=""text-align:left;"">" & xList(j).MaterialName & "</td>")
                                         sb.Append("</tr>")
                                     End If
@@ -1135,7 +1133,6 @@ Partial Public Class Inventory_CountStockAndRequestOrder
         Try
             Dim textFile As String
             Dim extension As String
-            Dim objDT As New DataTable
             Dim tFile As String
             Dim item As Integer()
             Dim docID As Integer = 0
@@ -1202,7 +1199,7 @@ Partial Public Class Inventory_CountStockAndRequestOrder
                                             notFoundCount = 0
                                         End If
                                         sb.Append("<td style=""text-align:center;"">" & (j + 1) & ".</td>")
-                                        sb.Append(" <td style=""text-align:left;"">" & xList(j).MaterialCode.ToString & "</td>")
+                                        sb.Append(" <td style=""text-align:left;"">" & xList(j).MaterialCode & "</td>")
                                         sb.Append(" <td style=""text-align:left;"">" & xList(j).MaterialName & "</td>")
                                         sb.Append("</tr>")
                                     End If
